@@ -225,7 +225,7 @@ Module Module1
 
                 End If
             Case "NO_OK"
-                arg = protocol.Split(" ", 2)
+                arg = protocol.Split({" "c}, 2)
                 Parla(0, "Usuari incorrecte: " & arg(1), Color.DarkRed)
                 writer.Close()
                 reader.Close()
@@ -273,13 +273,13 @@ Module Module1
                 End If
 
             Case "X"    ' Xat general
-                arg = protocol.Split(" "c, 3)
+                arg = protocol.Split({" "c}, 3)
                 Parla(0, $"[{Date.Now.ToString("HH:mm:ss")}] <{GetNom(arg(1))}> {arg(2)}")
             Case "XS"   ' Missatge del servidor
-                arg = protocol.Split(" "c, 2)
+                arg = protocol.Split({" "c}, 2)
                 ParlaServer(0, arg(1))
             Case "XP"   ' ID_Partida
-                arg = protocol.Split(" "c, 3)
+                arg = protocol.Split({" "c}, 3)
                 Try
                     Parla(1, "<" & GetNom(arg(1)) & "> " & arg(2))
                 Catch ex As Exception
@@ -296,7 +296,7 @@ Module Module1
 
                     protocol = protocol.Substring(0, protocol.Length - 1)
                 End If
-                arg = protocol.Split(" "c, 2)
+                arg = protocol.Split({" "c}, 2)
                 ParlaServer(1, arg(1))
 
             Case "PC"   ' Partida creada. $"PC ID_PARTIDA:obligada/lliure:min_elo:max_elo"
@@ -1043,6 +1043,14 @@ Module Module1
         Else
             Return "___"
         End If
+    End Function
+
+    ' Dictionary.TryAdd arrived after .NET Framework 4.8.
+    <Extension()>
+    Public Function TryAdd(Of TKey, TValue)(dic As Dictionary(Of TKey, TValue), key As TKey, value As TValue) As Boolean
+        If dic.ContainsKey(key) Then Return False
+        dic.Add(key, value)
+        Return True
     End Function
 
     Public Function GetElo(id As Integer) As String

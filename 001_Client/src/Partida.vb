@@ -191,7 +191,7 @@ Public Class Partida
         ' follows the 75x116 ratio: at scale 1.2 the width is 90 and the height is 90*116/75,
         ' stored as 139.
         Dim scale As Double = Me.Width / OriginalFinestra.Width
-        scale = Math.Clamp(scale, 0.8, 2.0)
+        scale = Math.Min(Math.Max(scale, 0.8), 2.0)
 
         For i = 0 To 11
             MaPic(i).Width = CW0 * scale
