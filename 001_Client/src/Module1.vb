@@ -1181,7 +1181,7 @@ Module Module1
                 .Columns("ELO").Visible = False
                 .Columns("Color").Visible = False
                 .Columns("Estat").Visible = False
-                .Columns("MHaInvitat").Visible = False
+                .Columns("MhaInvitat").Visible = False
                 .Columns("C_Estat").Visible = False
             End With
 
