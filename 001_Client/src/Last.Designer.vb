@@ -27,7 +27,7 @@ Partial Class Last
         Me.Last0 = New System.Windows.Forms.PictureBox()
         Me.Last1 = New System.Windows.Forms.PictureBox()
         Me.Ells = New System.Windows.Forms.ListBox()
-        Me.RightList = New System.Windows.Forms.ListBox()
+        Me.Nos = New System.Windows.Forms.ListBox()
         CType(Me.Last3, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.Last2, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.Last0, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -77,23 +77,23 @@ Partial Class Last
         Me.Ells.Size = New System.Drawing.Size(70, 288)
         Me.Ells.TabIndex = 33
         '
-        'RightList
+        'Nos
         '
-        Me.RightList.BackColor = System.Drawing.SystemColors.Control
-        Me.RightList.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.RightList.Font = New System.Drawing.Font("Consolas", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.RightList.FormattingEnabled = True
-        Me.RightList.Location = New System.Drawing.Point(347, 8)
-        Me.RightList.Name = "RightList"
-        Me.RightList.Size = New System.Drawing.Size(70, 288)
-        Me.RightList.TabIndex = 34
+        Me.Nos.BackColor = System.Drawing.SystemColors.Control
+        Me.Nos.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.Nos.Font = New System.Drawing.Font("Consolas", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Nos.FormattingEnabled = True
+        Me.Nos.Location = New System.Drawing.Point(347, 8)
+        Me.Nos.Name = "Nos"
+        Me.Nos.Size = New System.Drawing.Size(70, 288)
+        Me.Nos.TabIndex = 34
         '
         'Last
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 20.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(426, 318)
-        Me.Controls.Add(Me.RightList)
+        Me.Controls.Add(Me.Nos)
         Me.Controls.Add(Me.Ells)
         Me.Controls.Add(Me.Last1)
         Me.Controls.Add(Me.Last0)
@@ -114,5 +114,5 @@ Partial Class Last
     Friend WithEvents Last0 As PictureBox
     Friend WithEvents Last1 As PictureBox
     Friend WithEvents Ells As ListBox
-    Friend WithEvents RightList As ListBox
+    Friend WithEvents Nos As ListBox
 End Class

@@ -124,6 +124,13 @@ Module Module1
 
         Joc.Regles.CrearBaralla(Baralla)
 
+        For i = 0 To 59
+            BarallaPic(i) = FormBmp.Controls("PictureBox" & i)
+        Next
+        For i = 0 To 3
+            LastPic(i) = Last.Controls("Last" & i)
+        Next
+
         Partida.Hide()
 
     End Sub
@@ -559,7 +566,7 @@ Module Module1
 
             Case "TRUMFAR" 'TRUMFAR Protocol enviat per informar a un jugador que ha pogut trumfar
                 If Not un_de_sol OrElse on_soc = 0 Then
-                    Trumfar.Trumfar_5.Visible = (CDbl(arg(1)) = 1)
+                    Trumfar.CardPicture5.Visible = (CDbl(arg(1)) = 1)
                     Trumfar.Top = Partida.Tapete.Top + (Partida.Tapete.Height - Trumfar.Height) / 2
                     Trumfar.Left = Partida.Tapete.Left + (Partida.Tapete.Width - Trumfar.Width) / 2
                     Trumfar.Show()
