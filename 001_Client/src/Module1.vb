@@ -33,6 +33,7 @@ Module Module1
     Private TaulaUsuaris As New DataTable
     Private TaulaPartides As New DataTable
     Private TaulaCampionats As New DataTable
+    Public UsuarisLliures As DataView       ' usuaris amb Estat = 0, que la taula pot convidar
 
     Private Baralla(48) As Carta
     Private hand As New List(Of Carta)
@@ -116,6 +117,7 @@ Module Module1
 
         dv.RowFilter = "Estat = 0"
         Partida.GridUsers.DataSource = dv
+        UsuarisLliures = dv
 
         For Each it In Partida.GridUsers.Columns
             CType(it, DataGridViewColumn).Visible = False

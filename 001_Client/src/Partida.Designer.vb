@@ -277,7 +277,7 @@ Partial Class Partida
         ' 
         Iniciar.Location = New Point(824, 405)
         Iniciar.Name = "Iniciar"
-        Iniciar.Size = New Size(94, 29)
+        Iniciar.Size = New Size(94, 32)
         Iniciar.TabIndex = 33
         Iniciar.Text = "Iniciar"
         Iniciar.UseVisualStyleBackColor = True
@@ -306,7 +306,7 @@ Partial Class Partida
         ' 
         AfegirRobot.Location = New Point(824, 372)
         AfegirRobot.Name = "AfegirRobot"
-        AfegirRobot.Size = New Size(85, 27)
+        AfegirRobot.Size = New Size(85, 32)
         AfegirRobot.TabIndex = 35
         AfegirRobot.Text = "+Robot"
         AfegirRobot.UseVisualStyleBackColor = True

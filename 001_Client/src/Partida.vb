@@ -21,6 +21,8 @@ Public Class Partida
 
     Private Sub Partida_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Trumfar.Owner = Me
+        ' Closing a table disposes its window, and the next table is a new Partida.
+        GridUsers.DataSource = UsuarisLliures
 
         Tapete.BackColor = Color.FromArgb(0, 120, 0)
 
@@ -229,6 +231,8 @@ Public Class Partida
                     ctrl.Left = posicionsOriginals(ctrl).X * scale
                     ctrl.Width = originalTapete.Width * scale
                     ctrl.Height = originalTapete.Height * scale
+                    ' Mono clips the repaint to the old rounded region, so it is dropped until Paint sets the new one.
+                    Tapete.Region = Nothing
                     Tapete.Invalidate()
                 Case Else
                     Dim oldPos = posicionsOriginals(ctrl)
