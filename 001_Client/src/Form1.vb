@@ -61,7 +61,9 @@ Public Class Form1
     End Sub
 
     Private Sub GridGames_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles GridGames.CellFormatting
-        If Not Campionat.Checked Then e.CellStyle.BackColor = GridGames.Rows(e.RowIndex).DataBoundItem("ELO")
+        ' The championship standings, shown in the same grid, carry no colour.
+        Dim fila As DataRowView = GridGames.Rows(e.RowIndex).DataBoundItem
+        If fila.DataView.Table.Columns.Contains("ELO") Then e.CellStyle.BackColor = fila("ELO")
     End Sub
 
 End Class
