@@ -419,7 +419,7 @@ Module Module1
                 row.Delete()
 
             Case "PLENA"   'PLENA ID_PARTIDA:
-                Parla(0, "Partida plena " & arg(0))
+                Parla(0, "Partida plena " & arg(1))
                 Form1.Crear.Visible = True
                 IdPartida = -1
 

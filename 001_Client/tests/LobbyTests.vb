@@ -124,6 +124,7 @@ Public Class LobbyTests
             Dim convit = partides.FindIndex(Function(f) f("Id") = 5)
             Assert.Equal(Color.PaleVioletRed.ToArgb(), ColorDeFila(Function() Formes.Form1.GridGames, convit).ToArgb())
             srv.Envia("PLENA 5")
+            Espera(Function() Formes.Form1.XatGeneral.Text.Contains("Partida plena 5"))
             Dim fila = partides.FindIndex(Function(f) f("Id") = 3)
             Dispara(Function() Formes.Form1.GridGames, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, fila))
             Assert.Equal("PI 3", srv.Rep())
