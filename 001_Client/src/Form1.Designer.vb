@@ -143,7 +143,7 @@ Partial Class Form1
         Controls.Add(Crear)
         Controls.Add(Button1)
         Name = "Form1"
-        Text = "ButiNOU"
+        Text = "Botifarra"
         CType(GridUsers, ComponentModel.ISupportInitialize).EndInit()
         CType(GridGames, ComponentModel.ISupportInitialize).EndInit()
         ResumeLayout(False)
