@@ -378,9 +378,9 @@ Module Module1
                 End If
 
                 IdPartida = partidaId
-                sw_obligada = (row.Item("tipus_p") = "1")
+                sw_obligada = row IsNot Nothing AndAlso row.Item("tipus_p") = "1"
                 on_soc = posJugador
-                Partida.Text = myUser & ":Partida" & arg(1) & " " & Tipus(row.Item("tipus_p")) & " " & sw_propietari.ToString
+                Partida.Text = myUser & ":Partida" & arg(1) & " " & If(row Is Nothing, "", Tipus(row.Item("tipus_p"))) & " " & sw_propietari.ToString
 
                 ' Activem els noms dels jugadors que ja hi son a la partida
                 Partida.Show()

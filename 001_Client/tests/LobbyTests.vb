@@ -135,6 +135,15 @@ Public Class LobbyTests
     End Sub
 
     <Fact>
+    Public Sub GamesList_AGameNotListedStillOpensTheTableWhenTheServerSeatsMe()
+        Using srv = Entra()
+            srv.Envia("PI 20:8:7:0:0")
+            Espera(Function() Formes.Partida.Visible)
+            Assert.Equal({"pere", "anna"}, AlUi(Function() {Formes.Partida.Nom4.Text, Formes.Partida.Nom1.Text}))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GamesList_AGameAlreadyListedIsReportedNotAddedTwice()
         Using srv = Entra()
             srv.Envia("PARTIDES 0 3:1:8:0:0:0", "PP 3:0:0:0:9:0:0:0")
