@@ -872,7 +872,7 @@ Module Module1
                     Case "1"
                         ParlaServer(1, "Renunci acceptat.")
                     Case "2"
-                        ParlaServer(1, "Renunci denunciat i verificat de " & Noms(arg(2)).Text)
+                        ParlaServer(1, "Renunci denunciat i verificat de " & Noms((arg(2) - on_soc + 4) Mod 4).Text)
                         hand.Clear()
                 End Select
 
