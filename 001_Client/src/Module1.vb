@@ -98,7 +98,7 @@ Module Module1
         TaulaPartides.PrimaryKey = {TaulaPartides.Columns("Id")}
 
         TaulaCampionats.Columns.Add("Id", GetType(Integer))
-        TaulaCampionats.Columns.Add("PuntsDESC", GetType(Integer))
+        TaulaCampionats.Columns.Add("PuntsDESC", GetType(Double))
         TaulaCampionats.Columns.Add("Parella", GetType(String))
         TaulaCampionats.Columns.Add("P_G", GetType(Integer))
         TaulaCampionats.Columns.Add("P_E", GetType(Integer))

@@ -191,6 +191,10 @@ Public Class LobbyTests
                 Assert.Equal("anna - pere", taula(0)("Parella"))
                 Assert.Equal(1.0, taula(0)("Punts"))
                 Assert.Equal(2, taula(0)("GoalAv"))
+                ' A draw's half point counts in the order too.
+                srv.Envia("C_FIPART 102:2:2:1:2")
+                Espera(Function() Formes.Form1.GridGames.Rows.Count = 5)
+                Assert.Equal(10001.5, Files(Function() Formes.Form1.GridGames)(0)("PuntsDESC"))
                 ' Paired users leave the list of those who can still be invited.
                 Assert.Equal(0, AlUi(Function() Formes.Form1.GridUsers.Rows.Count))
                 srv.Envia("C_FI")
