@@ -250,7 +250,7 @@ Module Module1
                 ' esborrem l'usuari de Taula_Campi
                 If sw_campi_actiu = False Then
                     For Each drc As DataRow In TaulaCampionats.Rows
-                        If drc("Jg0") = arg(1) Or drc("Jg1") = arg(1) Then
+                        If drc("Jg0").ToString = arg(1) Or drc("Jg1").ToString = arg(1) Then
                             drc.Delete()
                             Exit For
                         End If

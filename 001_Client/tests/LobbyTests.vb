@@ -197,11 +197,13 @@ Public Class LobbyTests
                 Assert.Equal(10001.5, Files(Function() Formes.Form1.GridGames)(0)("PuntsDESC"))
                 ' Paired users leave the list of those who can still be invited.
                 Assert.Equal(0, AlUi(Function() Formes.Form1.GridUsers.Rows.Count))
-                srv.Envia("C_FI")
+                ' Users who leave once it is over, paired (marta) or not (11), leave the list.
+                srv.Envia("C_FI", "O 11", "O 10")
                 Espera(Function() Formes.Form1.C_desc.Text = "No hi ha campionat actiu.")
             Finally
                 AlUi(Sub() Formes.Form1.Campionat.Checked = False)
             End Try
+            Espera(Function() Formes.Form1.GridUsers.Rows.Count = 3)
             Assert.Contains("pere", Files(Function() Formes.Form1.GridUsers).Select(Function(f) CStr(f("Usuari"))))
         End Using
     End Sub
