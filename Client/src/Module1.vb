@@ -258,24 +258,24 @@ Module Module1
                 End If
 
             Case "I"    '###Usuari ONLINE###
-                Dim myUser = New User With {
+                Dim u = New User With {
                     .Id = arg(1),
                     .Name = arg(2),
                     .Elo = CDbl(arg(3)),
                     .color = Color.White,
                     .estat = 0
                 }
-                If Not Dic_User.TryAdd(CInt(arg(1)), myUser) Then
-                    Dic_User(myUser.Id).Elo = myUser.Elo
-                    Dic_User(myUser.Id).color = myUser.color
-                    Dic_User(myUser.Id).estat = myUser.estat
+                If Not Dic_User.TryAdd(CInt(arg(1)), u) Then
+                    Dic_User(u.Id).Elo = u.Elo
+                    Dic_User(u.Id).color = u.color
+                    Dic_User(u.Id).estat = u.estat
                 End If
                 Dim dr = TaulaUsuaris.Rows.Find(arg(1))
                 If dr Is Nothing Then
-                    TaulaUsuaris.Rows.Add(myUser.Id, myUser.Name, myUser.Elo, myUser.color, myUser.estat, 0, 0)
+                    TaulaUsuaris.Rows.Add(u.Id, u.Name, u.Elo, u.color, u.estat, 0, 0)
                 Else
-                    dr("Elo") = myUser.Elo
-                    dr("Color") = myUser.color
+                    dr("Elo") = u.Elo
+                    dr("Color") = u.color
                     dr("Estat") = 0
                     dr("MhaInvitat") = 0
                     dr("C_estat") = 0
@@ -310,11 +310,11 @@ Module Module1
 
             Case "PC"   ' Partida creada. $"PC ID_PARTIDA:obligada/lliure:min_elo:max_elo"
                 Partida.Show()
-                Dim Sostre As Integer = 1
-                Do While Sostre < 4
-                    Noms(Sostre).Enabled = True
-                    Noms(Sostre).AllowDrop = True
-                    Sostre = Sostre + 1
+                Dim i As Integer = 1
+                Do While i < 4
+                    Noms(i).Enabled = True
+                    Noms(i).AllowDrop = True
+                    i = i + 1
                 Loop
                 IdPartida = arg(1)
 
@@ -384,13 +384,13 @@ Module Module1
 
                 ' Activem els noms dels jugadors que ja hi son a la partida
                 Partida.Show()
-                Dim Segell As Integer = 0
+                Dim seient As Integer = 0
                 Dim ocupats As Integer = 0
                 Dim comptador As Integer = 0
                 Do While comptador < 4
-                    Segell = (comptador + on_soc) Mod 4
-                    If arg(Segell + 2) > 0 Then
-                        Noms(comptador).Text = Dic_User(arg(Segell + 2)).Name    '  arg comença desde el 2 amb els jugadors. Per això posem segell + 2
+                    seient = (comptador + on_soc) Mod 4
+                    If arg(seient + 2) > 0 Then
+                        Noms(comptador).Text = Dic_User(arg(seient + 2)).Name    '  arg comença desde el 2 amb els jugadors. Per això posem seient + 2
                         ocupats += 1
                     Else
                         Noms(comptador).Text = ""
@@ -535,8 +535,8 @@ Module Module1
                 Pinta()
 
             Case "REC_BASA"
-                Dim Segell As Integer = CInt(arg.Length) - 1
-                For i As Integer = 2 To Segell
+                Dim fin As Integer = arg.Length - 1
+                For i As Integer = 2 To fin
                     Juga_Pic(arg(i), ((CDbl(arg(1)) + i - 2 - on_soc + 4) Mod 4))
                 Next
 
@@ -546,10 +546,10 @@ Module Module1
                 End If
 
                 sw_partida_activa = True
-                Dim Forrellat As Integer = 3
-                Do While Forrellat <= 14
-                    hand.Add(Baralla(CInt(arg(Forrellat))))
-                    Forrellat = Forrellat + 1
+                Dim i As Integer = 3
+                Do While i <= 14
+                    hand.Add(Baralla(CInt(arg(i))))
+                    i = i + 1
                 Loop
 
                 For j As Integer = 0 To 3
@@ -582,8 +582,8 @@ Module Module1
 
                 trumfador = CInt(arg(2))
                 palTrumfo = CInt(arg(3))
-                For forrellat As Integer = 0 To 7
-                    TrumfoPic(forrellat).Image = Nothing
+                For i As Integer = 0 To 7
+                    TrumfoPic(i).Image = Nothing
                 Next
 
                 directe = (arg(4) = "1")
@@ -667,15 +667,15 @@ Module Module1
 
                 ElseIf arg.Length < 7 AndAlso on_soc = (jugador + 1) Mod 4 Then                        'Tanquem si jo sóc el jugador propietari d'aquesta basa.
 
-                    Dim dlc As New List(Of Carta)
+                    Dim cartesBasa As New List(Of Carta)
                     basa_ple = arg.Length - 4
                     For i As Integer = 0 To basa_ple                     'arg = "BASA", id_partida, jugador, carta1, carta2...
                         basa(i) = Baralla(arg(i + 3))
-                        dlc.Add(Baralla(arg(i + 3)))
+                        cartesBasa.Add(Baralla(arg(i + 3)))
                     Next
 
-                    Dim Guanya As Integer = Joc.Regles.Guanya(dlc, palTrumfo)
-                    valides = Joc.Regles.CartesValides(hand, dlc, Guanya, palTrumfo, sw_obligada)
+                    Dim Guanya As Integer = Joc.Regles.Guanya(cartesBasa, palTrumfo)
+                    valides = Joc.Regles.CartesValides(hand, cartesBasa, Guanya, palTrumfo, sw_obligada)
 
                     If Not un_de_sol OrElse on_soc = 0 Then
                         Activar()
@@ -878,12 +878,12 @@ Module Module1
 
             Case "ROBOT" ' ID:Nom. Alta d'un nou robot
 
-                Dim myUser = New User With {
+                Dim u = New User With {
                     .Id = arg(1),
                     .Name = arg(2),
                     .Elo = 0
                 }
-                Dic_User.TryAdd(CInt(arg(1)), myUser)
+                Dic_User.TryAdd(CInt(arg(1)), u)
 
             Case Else
                 Parla(0, "Protocol desconegut " & protocol)
@@ -1020,19 +1020,19 @@ Module Module1
 
     Public Sub Pinta()
         Dim Primer As Integer = (12 - hand.Count) / 2
-        Dim forajido As Integer = 0
-        Do While forajido <= Primer - 1
-            MaPic(forajido).Visible = False
-            forajido = forajido + 1
+        Dim i As Integer = 0
+        Do While i <= Primer - 1
+            MaPic(i).Visible = False
+            i = i + 1
         Loop
 
 
-        For forajido = 0 To hand.Count - 1
-            MaPic(forajido + Primer).Image = BarallaPic(hand(forajido).KeyCarta).Image
-            MaPic(forajido + Primer).Visible = True
+        For i = 0 To hand.Count - 1
+            MaPic(i + Primer).Image = BarallaPic(hand(i).KeyCarta).Image
+            MaPic(i + Primer).Visible = True
         Next
-        For forajido = (Primer + hand.Count) To 11
-            MaPic(forajido).Visible = False
+        For i = (Primer + hand.Count) To 11
+            MaPic(i).Visible = False
         Next
 
     End Sub
@@ -1046,9 +1046,9 @@ Module Module1
     End Function
 
     Public Function GetNom(id As Integer) As String
-        Dim Nom As User
-        If Dic_User.TryGetValue(id, Nom) Then
-            Return Nom.Name
+        Dim u As User
+        If Dic_User.TryGetValue(id, u) Then
+            Return u.Name
         Else
             Return "___"
         End If
@@ -1063,9 +1063,9 @@ Module Module1
     End Function
 
     Public Function GetElo(id As Integer) As String
-        Dim Nom As User
-        If Dic_User.TryGetValue(id, Nom) Then
-            Return "(" & Nom.Elo & ")"
+        Dim u As User
+        If Dic_User.TryGetValue(id, u) Then
+            Return "(" & u.Elo & ")"
         Else
             Return ""
         End If
