@@ -3,7 +3,6 @@ Imports System.Net.Sockets
 Imports Microsoft.Win32
 Imports System.IO
 Imports System.Text
-Imports System.Linq
 Imports Joc.Regles
 Imports Joc
 
@@ -207,7 +206,7 @@ Module Module1
             Case "PWD"
                 Dim txt As String = "PWD Error de sintaxi " & arg.Length
                 If arg.Length = 2 Then
-                    txt = $"{getMd5Hash(pwd & arg(1) & ipReal)}"
+                    txt = getMd5Hash(pwd & arg(1) & ipReal)
                 ElseIf arg.Length = 5 Then
                     Dim sortidaArgon2id As String = CalcularArgon2id(InputBox("Alta d'usuari, cal validar clau de pas del FORUMSi et plau, introdueix la CLAU DE PAS DEL FORUM.", "", ""), CStr(arg(4)), arg(1), arg(2), arg(3))
                     txt = $"{sortidaArgon2id} {pwd}"
@@ -526,10 +525,10 @@ Module Module1
                 Partida.Text = myUser & " " & Tipus(arg(2))
 
             Case "REC_CARTES"
-                Dim fin As Double = CDbl(arg(1)) + 1
-                Dim i As Double = 2
+                Dim fin As Integer = CInt(arg(1)) + 1
+                Dim i As Integer = 2
                 Do While i <= fin
-                    hand.Add(Baralla(CInt(arg(CInt(i)))))
+                    hand.Add(Baralla(CInt(arg(i))))
                     i += 1
                 Loop
                 Pinta()
@@ -1038,11 +1037,7 @@ Module Module1
     End Sub
 
     Public Function StringJugadors(detall() As String, pos As Integer) As String
-        Dim res As String
-
-        res = $"{GetNom(detall(pos))}{GetElo(detall(pos))}-{GetNom(detall(pos + 2))}{GetElo(detall(pos + 2))}{Environment.NewLine}{GetNom(detall(pos + 1))}{GetElo(detall(pos + 1))}-{GetNom(detall(pos + 3))}{GetElo(detall(pos + 3))}"
-
-        Return res
+        Return $"{GetNom(detall(pos))}{GetElo(detall(pos))}-{GetNom(detall(pos + 2))}{GetElo(detall(pos + 2))}{Environment.NewLine}{GetNom(detall(pos + 1))}{GetElo(detall(pos + 1))}-{GetNom(detall(pos + 3))}{GetElo(detall(pos + 3))}"
     End Function
 
     Public Function GetNom(id As Integer) As String

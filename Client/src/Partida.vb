@@ -117,13 +117,13 @@ Public Class Partida
         ' All twelve cards are disabled before Jugar, so no second card can be played until
         ' something enables them again.
         For i = 0 To 11
-            CType(MaPic(i), Control).Enabled = False
+            MaPic(i).Enabled = False
         Next
         ' Count the hidden cards in front of the first visible one and subtract them, so the card
         ' number becomes a position among the cards still held. For example, with Ma0 to Ma2
         ' hidden, double-clicking Ma5 gives -3 + 5 = 2.
         For i = 0 To 11
-            If CType(MaPic(i), Control).Visible Then Exit For
+            If MaPic(i).Visible Then Exit For
             pic -= 1
         Next
         pic += CType(CType(sender, Control).Name.Substring("Ma".Length), Integer)
@@ -255,7 +255,7 @@ Public Class Partida
             ' A drop on the user grid sends -1 as the target seat.
             Say($"PM {IdPartida}:{qui_es_mou}:-1") ' Convidar per users.
         Else ' Moure de lloc.
-            Dim nu As Integer = CDbl(sender.name.ToString().Substring(3)) - 1
+            Dim nu As Integer = CDbl(sender.name.Substring(3)) - 1
             ' Dropping a name on its own seat sends nothing.
             If qui_es_mou <> nu Then
                 Say($"PM {IdPartida}:{qui_es_mou}:{nu}") ' Moure mà de lloc.
