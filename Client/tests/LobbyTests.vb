@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 9 and 18 of the lobby, through Form1 as the program joins it.</summary>
+''' <summary>The lobby, through Form1 as the program joins it.</summary>
 Public Class LobbyTests
 
     <Fact>

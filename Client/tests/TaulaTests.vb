@@ -1,6 +1,4 @@
-Imports Client.Module1
-
-''' <summary>Jobs 10 to 17, 19 and 20 at the table, through Partida, Trumfar and Last.</summary>
+''' <summary>The table, through Partida, Trumfar and Last.</summary>
 Public Class TaulaTests
 
     ' A hand of 12: oro 0-3, copa 12-14, espasa 24-25, basto 36-37 and 47.

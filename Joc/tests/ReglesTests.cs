@@ -3,7 +3,7 @@ using System.Linq;
 using Joc;
 using Xunit;
 
-// Job 21: the card rules that the client's table runs through Joc.Regles.
+// The card rules that the client's table runs through Joc.Regles.
 public class ReglesTests
 {
     private const int Basto = 3; // trump in every trick below
