@@ -244,13 +244,13 @@ Public Class Partida
 
     Private originalTapete As Drawing.Size = Nothing
 
-    Private Sub Nom1_MouseDown(sender As Object, e As MouseEventArgs) Handles Nom2.MouseDown, Nom3.MouseDown, Nom4.MouseDown
+    Private Sub Nom_MouseDown(sender As Object, e As MouseEventArgs) Handles Nom2.MouseDown, Nom3.MouseDown, Nom4.MouseDown
         ' Only Nom2 to Nom4 start a drag. qui_es_mou holds the seat from 0, so Nom3 gives 2.
         qui_es_mou = sender.name.Substring(3) - 1
         DoDragDrop(sender, DragDropEffects.Move)
     End Sub
 
-    Private Sub Nom1_DragDrop(sender As Object, e As DragEventArgs) Handles Nom2.DragDrop, Nom3.DragDrop, Nom4.DragDrop, GridUsers.DragDrop
+    Private Sub Nom_DragDrop(sender As Object, e As DragEventArgs) Handles Nom2.DragDrop, Nom3.DragDrop, Nom4.DragDrop, GridUsers.DragDrop
         If sender.name = "GridUsers" Then
             ' A drop on the user grid sends -1 as the target seat.
             Say($"PM {IdPartida}:{qui_es_mou}:-1") ' Convidar per users.
@@ -263,7 +263,7 @@ Public Class Partida
         End If
     End Sub
 
-    Private Sub Nom1_DragEnter(sender As Object, e As DragEventArgs) Handles Nom2.DragEnter, Nom3.DragEnter, Nom4.DragEnter, GridUsers.DragEnter
+    Private Sub Nom_DragEnter(sender As Object, e As DragEventArgs) Handles Nom2.DragEnter, Nom3.DragEnter, Nom4.DragEnter, GridUsers.DragEnter
         e.Effect = DragDropEffects.Move
     End Sub
 

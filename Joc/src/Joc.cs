@@ -150,10 +150,10 @@ namespace Joc
             bool parellGuanyant = (PosicioGuanyant % 2) == (basa.Count % 2);
 
             // Té ma del pal de sortida?
-            bool teixit = hand.Any(c => c.Pal == basa[0].Pal);
+            bool tePalSortida = hand.Any(c => c.Pal == basa[0].Pal);
 
             // basa must hold at least the lead card, because basa[0] is read above.
-            if (teixit)
+            if (tePalSortida)
             {
                 if (parellGuanyant) // no cal fer força
                 {
